@@ -5,8 +5,4 @@ Public Class AboutBox1
         LabelProductName.Text = My.Application.Info.Title
         LabelVersion.Text = "Version " & My.Application.Info.Version.ToString
     End Sub
-
-    Private Sub OKButton_Click(sender As Object, e As EventArgs) Handles OKButton.Click
-        Me.Close()
-    End Sub
 End Class
