@@ -117,19 +117,19 @@ Public Class Form1
         End If
         Dim dfsize As Long = 0
         Dim stream_write As FileStream
-        'Check if the file to be saved exists
-        If IO.File.Exists(dfile) Then
-            stream_write = New FileStream(dfile, FileMode.Append, FileAccess.Write, FileShare.None)
-            Dim info As New FileInfo(dfile)
-            dfsize = info.Length
-        Else
-            stream_write = New FileStream(dfile, FileMode.Create, FileAccess.Write, FileShare.None)
-        End If
-        ' VB arrays are sized by upper bound, so this holds 131073 bytes, and each read asks for
-        ' at most 131072 of them.
-        Dim bytardr(131072) As Byte
-        Dim rval As Integer
         Try
+            'Check if the file to be saved exists
+            If IO.File.Exists(dfile) Then
+                stream_write = New FileStream(dfile, FileMode.Append, FileAccess.Write, FileShare.None)
+                Dim info As New FileInfo(dfile)
+                dfsize = info.Length
+            Else
+                stream_write = New FileStream(dfile, FileMode.Create, FileAccess.Write, FileShare.None)
+            End If
+            ' VB arrays are sized by upper bound, so this holds 131073 bytes, and each read asks for
+            ' at most 131072 of them.
+            Dim bytardr(131072) As Byte
+            Dim rval As Integer
             'read file details
             Dim sr As HttpWebRequest = WebRequest.Create(dURL)
             ' Resume: a partial file's length becomes the start of the requested byte range, and
@@ -175,7 +175,7 @@ Public Class Form1
                 End
             End If
         Catch
-            stream_write.Close()
+            If stream_write IsNot Nothing Then stream_write.Close()
             ToolStripButton3.Text = "Start"
             If rthread.Contains(dindex) Then
                 rthread.Remove(dindex)

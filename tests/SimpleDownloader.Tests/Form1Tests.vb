@@ -166,6 +166,15 @@ Public Class Form1Tests
         Assert.Equal("Start", form.ToolStripButton3.Text)
         SelectRow(form, 0)
         Assert.Equal("Stop", form.ToolStripButton3.Text)
+
+        ' A row saved to the file that the running download holds fails alone.
+        Add(form, server.Url("file.bin"), "stall.bin")
+        SelectRow(form, 2)
+        form.ToolStripButton3.PerformClick()
+        WaitFor(Function() form.ToolStripButton3.Text = "Start")
+        Assert.Equal("0", form.ListView1.Items(2).SubItems(2).Text)
+        SelectRow(form, 0)
+        Assert.Equal("Stop", form.ToolStripButton3.Text)
         form.ToolStripButton3.PerformClick()
         WaitFor(Function() Closed("C:\Downloads\stall.bin"))
     End Sub
