@@ -88,7 +88,7 @@ Public Class Form1
 
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' Download threads update the list and bars directly, without Invoke.
+        ' Download threads update the list, bars and button through Invoke, on this thread.
         CheckForIllegalCrossThreadCalls = False
         ToolStripProgressBar1.Visible = False
         ' Bars are placed at fixed coordinates and do not move with the rows.
@@ -140,7 +140,7 @@ Public Class Form1
             Dim ssr As HttpWebResponse = sr.GetResponse
             Dim dfileK, bwv As Object
             Dim sadr As Stream = sr.GetResponse.GetResponseStream
-            dpbar.Maximum = 100
+            Invoke(Sub() dpbar.Maximum = 100)
             Do
                 rval = sadr.Read(bytardr, 0, 131072)
                 stream_write.Write(bytardr, 0, rval)
@@ -148,38 +148,44 @@ Public Class Form1
                 ' Downloaded KB is the file length over 1024, rounded: 1536000 bytes gives 1500.
                 dfileK = Math.Round(info.Length / 1024)
                 ' The row and bar are only touched when the KB figure changes, not on every read.
-                If sdList.SubItems(2).Text <> dfileK.ToString Then
-                    sdList.SubItems(2).Text = dfileK
-                    ' Percent is 100 divided by total KB, times downloaded KB, to one decimal: 100
-                    ' / 2048 * 512 = 25.
-                    bwv = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1)
-                    sdList.SubItems(4).Text = bwv & " %"
-                    dpbar.Value = Int(bwv)
-                End If
+                Invoke(Sub()
+                           If sdList.SubItems(2).Text <> dfileK.ToString Then
+                               sdList.SubItems(2).Text = dfileK
+                               ' Percent is 100 divided by total KB, times downloaded KB, to one
+                               ' decimal: 100 / 2048 * 512 = 25.
+                               bwv = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1)
+                               sdList.SubItems(4).Text = bwv & " %"
+                               dpbar.Value = Int(bwv)
+                           End If
+                       End Sub)
             Loop While Not rval = 0
-            dpbar.Value = dpbar.Maximum
+            Invoke(Sub() dpbar.Value = dpbar.Maximum)
             sadr.Close()
             stream_write.Close()
-            ToolStripButton3.Text = "Start"
+            Invoke(Sub()
+                       ToolStripButton3.Text = "Start"
 
-            sdList.SubItems(2).Text = Math.Round(New FileInfo(dfile).Length / 1024)
-            sdList.SubItems(4).Text = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1) & " %"
-            ' This entry is removed before the count check, so shutdown happens only when no other
-            ' download is still registered.
-            If rthread.Contains(dindex) Then
-                rthread.Remove(dindex)
-            End If
+                       sdList.SubItems(2).Text = Math.Round(New FileInfo(dfile).Length / 1024)
+                       sdList.SubItems(4).Text = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1) & " %"
+                       ' This entry is removed before the count check, so shutdown happens only
+                       ' when no other download is still registered.
+                       If rthread.Contains(dindex) Then
+                           rthread.Remove(dindex)
+                       End If
+                   End Sub)
             If ShutdownAfterDownloadToolStripMenuItem.Checked And rthread.Count = 0 Then
-                SaveForm()
+                Invoke(Sub() SaveForm())
                 Shell("shutdown /s /t 0", AppWinStyle.Hide)
                 End
             End If
         Catch
             If stream_write IsNot Nothing Then stream_write.Close()
-            ToolStripButton3.Text = "Start"
-            If rthread.Contains(dindex) Then
-                rthread.Remove(dindex)
-            End If
+            Invoke(Sub()
+                       ToolStripButton3.Text = "Start"
+                       If rthread.Contains(dindex) Then
+                           rthread.Remove(dindex)
+                       End If
+                   End Sub)
         End Try
     End Sub
 

@@ -123,12 +123,14 @@ Public Class Form1Tests
         Add(form, server.Url("file.bin"), "first.bin")
         Add(form, server.Url("file.bin"), "second.bin")
         SelectRow(form, 1)
+        Dim threads As New List(Of Integer)
+        AddHandler form.ToolStripButton3.TextChanged, Sub() threads.Add(Thread.CurrentThread.ManagedThreadId)
         form.ToolStripButton3.PerformClick()
-        WaitFor(Function() form.ListView1.Items(1).SubItems(4).Text = "100 %")
+        WaitFor(Function() form.ToolStripButton3.Text = "Start")
+        Assert.Equal({Thread.CurrentThread.ManagedThreadId}, threads.Distinct())
         Assert.Equal(server.Data, File.ReadAllBytes("C:\Downloads\second.bin"))
         Assert.Equal({server.Url("file.bin") & "|300|0|C:\Downloads\first.bin|", server.Url("file.bin") & "|300|300|C:\Downloads\second.bin|100 %"}, Rows(form))
         Assert.Equal({0, 100}, Bars(form).Select(Function(b) b.Value).OrderBy(Function(v) v))
-        Assert.Equal("Start", form.ToolStripButton3.Text)
 
         form.ListView1.SelectedItems.Clear()
         form.ToolStripButton3.PerformClick()
@@ -149,7 +151,7 @@ Public Class Form1Tests
         Assert.Equal(server.Data.Length \ 3, New FileInfo("C:\Downloads\stall.bin").Length)
 
         form.ToolStripButton3.PerformClick()
-        WaitFor(Function() form.ListView1.Items(0).SubItems(4).Text = "100 %")
+        WaitFor(Function() form.ListView1.Items(0).SubItems(4).Text = "100 %" AndAlso Closed("C:\Downloads\stall.bin"))
         Assert.Equal({"bytes=" & server.Data.Length \ 3 & "-"}, server.Ranges)
         Assert.Equal(server.Data, File.ReadAllBytes("C:\Downloads\stall.bin"))
     End Sub
