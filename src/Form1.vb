@@ -138,6 +138,11 @@ Public Class Form1
                 sr.AddRange(dfsize)
             End If
             Dim ssr As HttpWebResponse = sr.GetResponse
+            ' A server that ignores the range sends the whole file, which replaces the partial one.
+            If dfsize <> 0 And ssr.StatusCode <> HttpStatusCode.PartialContent Then
+                stream_write.Close()
+                stream_write = New FileStream(dfile, FileMode.Create, FileAccess.Write, FileShare.None)
+            End If
             Dim dfileK, bwv As Object
             Dim sadr As Stream = sr.GetResponse.GetResponseStream
             Invoke(Sub() dpbar.Maximum = 100)

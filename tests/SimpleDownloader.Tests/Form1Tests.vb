@@ -154,6 +154,14 @@ Public Class Form1Tests
         WaitFor(Function() form.ListView1.Items(0).SubItems(4).Text = "100 %" AndAlso Closed("C:\Downloads\stall.bin"))
         Assert.Equal({"bytes=" & server.Data.Length \ 3 & "-"}, server.Ranges)
         Assert.Equal(server.Data, File.ReadAllBytes("C:\Downloads\stall.bin"))
+
+        ' A server that ignores the range sends the whole file again.
+        Add(form, server.Url("whole.bin"), Nothing)
+        File.WriteAllBytes("C:\Downloads\whole.bin", server.Data.Take(1000).ToArray())
+        SelectRow(form, 1)
+        form.ToolStripButton3.PerformClick()
+        WaitFor(Function() form.ListView1.Items(1).SubItems(4).Text <> "" AndAlso Closed("C:\Downloads\whole.bin"))
+        Assert.Equal(server.Data, File.ReadAllBytes("C:\Downloads\whole.bin"))
     End Sub
 
     <Fact>

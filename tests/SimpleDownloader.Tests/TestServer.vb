@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Serves the test's own bytes on 127.0.0.1. Paths ending in .bin give Data, from the start of a
 ''' "bytes=N-" range when one is asked for; other paths give 404. A request for stall.bin without
-''' a range sends a third of Data, then waits until the server is disposed.
+''' a range sends a third of Data, then waits until the server is disposed. whole.bin ignores ranges.
 ''' </summary>
 Friend Class TestServer
     Implements IDisposable
@@ -43,7 +43,7 @@ Friend Class TestServer
                 response.StatusCode = 404
                 Return
             End If
-            Dim range = context.Request.Headers("Range")
+            Dim range = If(context.Request.Url.AbsolutePath = "/whole.bin", Nothing, context.Request.Headers("Range"))
             Dim start = 0
             If range IsNot Nothing Then
                 SyncLock Ranges
