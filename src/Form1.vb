@@ -157,10 +157,13 @@ Public Class Form1
                            If sdList.SubItems(2).Text <> dfileK.ToString Then
                                sdList.SubItems(2).Text = dfileK
                                ' Percent is 100 divided by total KB, times downloaded KB, to one
-                               ' decimal: 100 / 2048 * 512 = 25.
-                               bwv = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1)
-                               sdList.SubItems(4).Text = bwv & " %"
-                               dpbar.Value = Int(bwv)
+                               ' decimal: 100 / 2048 * 512 = 25. A total of 0 KB (the server sent
+                               ' no length) gives no percent.
+                               If Val(sdList.SubItems(1).Text) <> 0 Then
+                                   bwv = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1)
+                                   sdList.SubItems(4).Text = bwv & " %"
+                                   dpbar.Value = Int(bwv)
+                               End If
                            End If
                        End Sub)
             Loop While Not rval = 0
@@ -171,7 +174,9 @@ Public Class Form1
                        ToolStripButton3.Text = "Start"
 
                        sdList.SubItems(2).Text = Math.Round(New FileInfo(dfile).Length / 1024)
-                       sdList.SubItems(4).Text = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1) & " %"
+                       If Val(sdList.SubItems(1).Text) <> 0 Then
+                           sdList.SubItems(4).Text = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1) & " %"
+                       End If
                        ' This entry is removed before the count check, so shutdown happens only
                        ' when no other download is still registered.
                        If rthread.Contains(dindex) Then

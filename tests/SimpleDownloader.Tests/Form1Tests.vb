@@ -132,6 +132,13 @@ Public Class Form1Tests
         Assert.Equal({server.Url("file.bin") & "|300|0|C:\Downloads\first.bin|", server.Url("file.bin") & "|300|300|C:\Downloads\second.bin|100 %"}, Rows(form))
         Assert.Equal({0, 100}, Bars(form).Select(Function(b) b.Value).OrderBy(Function(v) v))
 
+        ' With no length sent the total is 0 KB, and the download still runs to the end.
+        Add(form, server.Url("chunked.bin"), Nothing)
+        SelectRow(form, 2)
+        form.ToolStripButton3.PerformClick()
+        WaitFor(Function() form.ToolStripButton3.Text = "Start")
+        Assert.Equal(server.Data, File.ReadAllBytes("C:\Downloads\chunked.bin"))
+
         form.ListView1.SelectedItems.Clear()
         form.ToolStripButton3.PerformClick()
         Assert.Contains("Please select an item to Start or Stop", shown)

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Serves the test's own bytes on 127.0.0.1. Paths ending in .bin give Data, from the start of a
 ''' "bytes=N-" range when one is asked for; other paths give 404. A request for stall.bin without
-''' a range sends a third of Data, then waits until the server is disposed. whole.bin ignores ranges.
+''' a range sends a third of Data, then waits until the server is disposed. whole.bin ignores ranges;
+''' chunked.bin is sent with no length.
 ''' </summary>
 Friend Class TestServer
     Implements IDisposable
@@ -52,7 +53,7 @@ Friend Class TestServer
                 start = CInt(range.Substring("bytes=".Length).TrimEnd("-"c))
                 response.StatusCode = 206
             End If
-            response.ContentLength64 = Data.Length - start
+            If context.Request.Url.AbsolutePath = "/chunked.bin" Then response.SendChunked = True Else response.ContentLength64 = Data.Length - start
             Dim first = Data.Length - start
             If range Is Nothing AndAlso context.Request.Url.AbsolutePath = "/stall.bin" Then first = Data.Length \ 3
             response.OutputStream.Write(Data, start, first)
