@@ -48,7 +48,7 @@ Public Class Form1
             sf.Close()
             NotifyIcon1.Visible = False
         Catch ex As Exception
-
+            MsgBox("The download list could not be saved: " & ex.Message)
         End Try
     End Sub
     Sub LoadForm()

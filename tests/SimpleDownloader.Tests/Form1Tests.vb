@@ -218,6 +218,13 @@ Public Class Form1Tests
         Dim again = Open()
         Assert.Equal(Rows(form), Rows(again))
         Assert.Equal(2, Bars(again).Length)
+
+        ' A list that can't be written is reported.
+        File.Delete(settingsFile)
+        Directory.CreateDirectory(settingsFile)
+        form.SaveForm()
+        Directory.Delete(settingsFile)
+        Assert.Contains(shown, Function(s) s.StartsWith("The download list could not be saved"))
     End Sub
 
     <Fact>
