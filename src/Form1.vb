@@ -278,6 +278,8 @@ Public Class Form1
     End Sub
     Sub DownloadRemove()
         Try
+            ' With nothing selected this throws before any bar is touched.
+            ListView1.SelectedItems(0).Remove()
             ' All bars are disposed and rebuilt so keys match the shifted item indexes after
             ' removal.
             For Each key In cbar.Keys
@@ -285,7 +287,6 @@ Public Class Form1
                 tmp.Dispose()
             Next
             cbar.Clear()
-            ListView1.SelectedItems(0).Remove()
             refreshbars()
         Catch ex As Exception
 

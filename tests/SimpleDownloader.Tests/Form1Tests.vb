@@ -203,6 +203,7 @@ Public Class Form1Tests
         Add(form, server.Url("file.bin"), "b.bin")
         form.ToolStripButton2.PerformClick()
         Assert.Equal(2, form.ListView1.Items.Count)
+        Assert.Equal(2, Bars(form).Length)
         SelectRow(form, 0)
         form.ToolStripButton2.PerformClick()
         Assert.Equal({server.Url("file.bin") & "|300|0|C:\Downloads\b.bin|"}, Rows(form))
