@@ -243,7 +243,6 @@ Public Class Form1
             ssr = sr.GetResponse
             If ssr.StatusCode = HttpStatusCode.OK Then
                 iloop = ssr.ContentLength
-                ssr.Close()
                 Dim fitem As New ListViewItem(dURL)
                 ' Size in KB is ContentLength over 1024, rounded: 1048576 gives 1024.
                 fitem.SubItems.Add(Math.Round(iloop / 1024))
@@ -259,6 +258,7 @@ Public Class Form1
                 MsgBox("Server returned " + ssr.StatusCode.ToString)
 
             End If
+            ssr.Close()
         Catch ex As Exception
             MsgBox("Error occured while downloading")
             Exit Sub
