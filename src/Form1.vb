@@ -117,6 +117,7 @@ Public Class Form1
         End If
         Dim dfsize As Long = 0
         Dim stream_write As FileStream
+        Dim sadr As Stream
         Try
             'Check if the file to be saved exists
             If IO.File.Exists(dfile) Then
@@ -144,7 +145,7 @@ Public Class Form1
                 stream_write = New FileStream(dfile, FileMode.Create, FileAccess.Write, FileShare.None)
             End If
             Dim dfileK, bwv As Object
-            Dim sadr As Stream = sr.GetResponse.GetResponseStream
+            sadr = sr.GetResponse.GetResponseStream
             Invoke(Sub() dpbar.Maximum = 100)
             Do
                 rval = sadr.Read(bytardr, 0, 131072)
@@ -190,6 +191,7 @@ Public Class Form1
             End If
         Catch
             If stream_write IsNot Nothing Then stream_write.Close()
+            If sadr IsNot Nothing Then sadr.Close()
             Invoke(Sub()
                        ToolStripButton3.Text = "Start"
                        If rthread.Contains(dindex) Then
