@@ -52,10 +52,11 @@ Public Class Form1
         End Try
     End Sub
     Sub LoadForm()
+        Dim sfile As FileStream
         Try
             ' A missing or short file throws, is caught, and leaves the list with what was read so
             ' far.
-            Dim sfile As New FileStream(AppDomain.CurrentDomain.BaseDirectory + "settings.dat", FileMode.Open, FileAccess.Read)
+            sfile = New FileStream(AppDomain.CurrentDomain.BaseDirectory + "settings.dat", FileMode.Open, FileAccess.Read)
             Dim lf As New BinaryReader(sfile)
             Dim lcount As Integer = lf.ReadInt32()
             For c As Integer = 1 To lcount
@@ -69,7 +70,7 @@ Public Class Form1
             Next
             sfile.Close()
         Catch ex As Exception
-
+            If sfile IsNot Nothing Then sfile.Close()
         End Try
     End Sub
 
