@@ -118,7 +118,7 @@ Public Class Form1
         End If
         Dim dfsize As Long = 0
         Dim stream_write As FileStream
-        Dim sadr As Stream
+        Dim stream_read As Stream
         Try
             'Check if the file to be saved exists
             If IO.File.Exists(dfile) Then
@@ -130,7 +130,7 @@ Public Class Form1
             End If
             ' VB arrays are sized by upper bound, so this holds 131073 bytes, and each read asks for
             ' at most 131072 of them.
-            Dim bytardr(131072) As Byte
+            Dim buffer(131072) As Byte
             Dim rval As Integer
             'read file details
             Dim sr As HttpWebRequest = WebRequest.Create(dURL)
@@ -145,12 +145,12 @@ Public Class Form1
                 stream_write.Close()
                 stream_write = New FileStream(dfile, FileMode.Create, FileAccess.Write, FileShare.None)
             End If
-            Dim dfileK, bwv As Object
-            sadr = sr.GetResponse.GetResponseStream
+            Dim dfileK, percent As Object
+            stream_read = sr.GetResponse.GetResponseStream
             Invoke(Sub() dpbar.Maximum = 100)
             Do
-                rval = sadr.Read(bytardr, 0, 131072)
-                stream_write.Write(bytardr, 0, rval)
+                rval = stream_read.Read(buffer, 0, 131072)
+                stream_write.Write(buffer, 0, rval)
                 Dim info As New FileInfo(dfile)
                 ' Downloaded KB is the file length over 1024, rounded: 1536000 bytes gives 1500.
                 dfileK = Math.Round(info.Length / 1024)
@@ -162,15 +162,15 @@ Public Class Form1
                                ' decimal: 100 / 2048 * 512 = 25. A total of 0 KB (the server sent
                                ' no length) gives no percent.
                                If Val(sdList.SubItems(1).Text) <> 0 Then
-                                   bwv = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1)
-                                   sdList.SubItems(4).Text = bwv & " %"
-                                   dpbar.Value = Int(bwv)
+                                   percent = Math.Round(100 / Val(sdList.SubItems(1).Text) * Val(sdList.SubItems(2).Text), 1)
+                                   sdList.SubItems(4).Text = percent & " %"
+                                   dpbar.Value = Int(percent)
                                End If
                            End If
                        End Sub)
             Loop While Not rval = 0
             Invoke(Sub() dpbar.Value = dpbar.Maximum)
-            sadr.Close()
+            stream_read.Close()
             stream_write.Close()
             Invoke(Sub()
                        ToolStripButton3.Text = "Start"
@@ -192,7 +192,7 @@ Public Class Form1
             End If
         Catch
             If stream_write IsNot Nothing Then stream_write.Close()
-            If sadr IsNot Nothing Then sadr.Close()
+            If stream_read IsNot Nothing Then stream_read.Close()
             Invoke(Sub()
                        ToolStripButton3.Text = "Start"
                        If rthread.Contains(dindex) Then
