@@ -221,10 +221,10 @@ Public Class Form1
         ListView1.Height = Me.Height - 18
     End Sub
     Sub DownloadAdd()
-        Dim fssv, fparts As Object
+        Dim fname, fparts As Object
         Dim sr As HttpWebRequest
         Dim ssr As HttpWebResponse
-        Dim iloop As Object
+        Dim fsize As Object
         Dim dURL As String
         dURL = InputBox("Enter the URL of the file to be downloaded", "Add Download", "")
         'check if the url is valid
@@ -235,9 +235,9 @@ Public Class Form1
         fparts = Split(dURL, "/")
         ' Default save name is the text after the last "/". An address ending in "/" gives an
         ' empty name, and the next check exits.
-        fssv = fparts(UBound(fparts))
-        fssv = InputBox("Download file as", "Enter name of saved file", fssv)
-        If fssv = "" Then
+        fname = fparts(UBound(fparts))
+        fname = InputBox("Download file as", "Enter name of saved file", fname)
+        If fname = "" Then
             Exit Sub
         End If
 
@@ -245,12 +245,12 @@ Public Class Form1
             sr = HttpWebRequest.Create(dURL)
             ssr = sr.GetResponse
             If ssr.StatusCode = HttpStatusCode.OK Then
-                iloop = ssr.ContentLength
+                fsize = ssr.ContentLength
                 Dim fitem As New ListViewItem(dURL)
                 ' Size in KB is ContentLength over 1024, rounded: 1048576 gives 1024.
-                fitem.SubItems.Add(Math.Round(iloop / 1024))
+                fitem.SubItems.Add(Math.Round(fsize / 1024))
                 fitem.SubItems.Add(0)
-                fitem.SubItems.Add(fpath & fssv)
+                fitem.SubItems.Add(fpath & fname)
                 fitem.SubItems.Add("")
                 ListView1.Items.Add(fitem)
                 Dim tmpbar As ProgressBar = ListView_AddProgressBar(ListView1, Val(ListView1.Items.Count) - 1, 4)
