@@ -253,7 +253,7 @@ Public Class Form1
                 fitem.SubItems.Add(fpath & fname)
                 fitem.SubItems.Add("")
                 ListView1.Items.Add(fitem)
-                Dim tmpbar As ProgressBar = ListView_AddProgressBar(ListView1, Val(ListView1.Items.Count) - 1, 4)
+                Dim tmpbar As ProgressBar = ListView_AddProgressBar(ListView1, ListView1.Items.Count - 1, 4)
                 ' cbar.Count equals the new item's index only while keys stay contiguous from 0.
                 cbar.Add(cbar.Count, tmpbar)
 
