@@ -146,7 +146,7 @@ Public Class Form1
                 stream_write = New FileStream(dfile, FileMode.Create, FileAccess.Write, FileShare.None)
             End If
             Dim dfileK, percent As Object
-            stream_read = sr.GetResponse.GetResponseStream
+            stream_read = ssr.GetResponseStream
             Invoke(Sub() dpbar.Maximum = 100)
             Do
                 rval = stream_read.Read(buffer, 0, 131072)
